@@ -43,7 +43,7 @@ Public Class frmRevitIni
             Dim s1 As String
             For Each s1 In FileOpenDialog.FileNames
                 ' The comparison ignores case; if several chosen files match, the last one wins.
-                If Strings.Right(UCase(s1), 13) = "CYDEREN.DLL" Then
+                If Strings.Right(UCase(s1), 11) = "CYDEREN.DLL" Then
                     b1 = True
                     ETABSPath = s1
                 End If

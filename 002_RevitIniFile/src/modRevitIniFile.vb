@@ -317,11 +317,11 @@ BadPath:
 
             sw.WriteLine("[ExternalCommands]")
             sw.WriteLine("ECCount=2")
-            sw.WriteLine("ECClassName1=CydeRen.Class1")
+            sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
             sw.WriteLine("ECName1=Send Model to ETABS...")
             sw.WriteLine("ECDescription1=Export to ETABS...")
             sw.WriteLine("ECAssembly1=" & ETABSDLLName)
-            sw.WriteLine("ECClassName2=CydeRen.Class2")
+            sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
             sw.WriteLine("ECName2=Update Model from ETABS...")
             sw.WriteLine("ECDescription2=Import from ETABS...")
             sw.WriteLine("ECAssembly2=" & ETABSDLLName)
@@ -344,11 +344,11 @@ BadPath:
         Else
             sw.WriteLine("[ExternalCommands]")
             sw.WriteLine("ECCount=2")
-            sw.WriteLine("ECClassName1=CydeRen.Class1")
+            sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
             sw.WriteLine("ECName1=Send Model to ETABS...")
             sw.WriteLine("ECDescription1=Export to ETABS...")
             sw.WriteLine("ECAssembly1=" & ETABSDLLName)
-            sw.WriteLine("ECClassName2=CydeRen.Class2")
+            sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
             sw.WriteLine("ECName2=Update Model from ETABS...")
             sw.WriteLine("ECDescription2=Import from ETABS...")
             sw.WriteLine("ECAssembly2=" & ETABSDLLName)
@@ -465,11 +465,11 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
             temp = GetStringValue(rtvECInfo(j).ECClassName, ECStr)
             ' An existing entry for either class keeps its number, name and description; only its
             ' assembly line is set to the new DLL path, and it is added if it was missing.
-            If Trim(temp) = "CydeRen.Class1" Then
+            If Trim(temp) = "CydeRen.ExportImportCommand" Then
                 chk1 = True
                 rtvECInfo(j).ECAssembly = "ECAssembly" & Trim(Str(i)) & "=" & ETABSDLLname
             End If
-            If Trim(temp) = "CydeRen.Class2" Then
+            If Trim(temp) = "CydeRen.ExportEtabsCommand" Then
                 chk2 = True
                 rtvECInfo(j).ECAssembly = "ECAssembly" & Trim(Str(i)) & "=" & ETABSDLLname
             End If
@@ -497,12 +497,12 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
 
         Next i
         ' Missing classes are appended after the existing ones with the next numbers. Example:
-        ' ECCount=3 with neither present gives Class1 as 4, Class2 as 5 and ECCount=5.
+        ' ECCount=3 with neither present gives ExportImportCommand as 4, ExportEtabsCommand as 5 and ECCount=5.
         If chk1 = False Then
             NumECs = NumECs + 1
             totOutText = totOutText + 4
             ReDim Preserve outText(totOutText)
-            outText(totOutText - 3) = "ECClassName" & Trim(Str(NumECs)) & "=CydeRen.Class1"
+            outText(totOutText - 3) = "ECClassName" & Trim(Str(NumECs)) & "=CydeRen.ExportImportCommand"
             outText(totOutText - 2) = "ECName" & Trim(Str(NumECs)) & "=Send Model to ETABS..."
             outText(totOutText - 1) = "ECDescription" & Trim(Str(NumECs)) & "=Export to ETABS..."
             outText(totOutText) = "ECAssembly" & Trim(Str(NumECs)) & "=" & ETABSDLLname
@@ -511,7 +511,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
             NumECs = NumECs + 1
             totOutText = totOutText + 4
             ReDim Preserve outText(totOutText)
-            outText(totOutText - 3) = "ECClassName" & Trim(Str(NumECs)) & "=CydeRen.Class2"
+            outText(totOutText - 3) = "ECClassName" & Trim(Str(NumECs)) & "=CydeRen.ExportEtabsCommand"
             outText(totOutText - 2) = "ECName" & Trim(Str(NumECs)) & "=Update Model from ETABS..."
             outText(totOutText - 1) = "ECDescription" & Trim(Str(NumECs)) & "=Import from ETABS..."
             outText(totOutText) = "ECAssembly" & Trim(Str(NumECs)) & "=" & ETABSDLLname
@@ -576,11 +576,11 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
         sw.WriteLine("Structural=1")
         sw.WriteLine("[ExternalCommands]")
         sw.WriteLine("ECCount=2")
-        sw.WriteLine("ECClassName1=CydeRen.Class1")
+        sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
         sw.WriteLine("ECName1=Send Model to ETABS...")
         sw.WriteLine("ECDescription1=Export to ETABS...")
         sw.WriteLine("ECAssembly1=" & EtabsDLLName)
-        sw.WriteLine("ECClassName2=CydeRen.Class2")
+        sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
         sw.WriteLine("ECName2=Update Model from ETABS...")
         sw.WriteLine("ECDescription2=Import from ETABS...")
         sw.WriteLine("ECAssembly2=" & EtabsDLLName)

@@ -9,7 +9,7 @@
 '   grid        <name> <curve>
 '   material    <name> <type> [<built-in id>=<value> ...]
 '   symbol      <family> <name> [<parameter>=<value> ...]
-'   beam | column | footing  <family> <symbol> <curve>      an instance with its analytical curve
+'   beam | column | footing  <family> <symbol> [<curve>]    an instance with its analytical curve
 '   wall        <name> <width> [loop <curve>]...             no loop: no analytical model
 '   floor       <name> [layer <thickness> <material>]... loop <curve> [loop <curve>]...
 '   loadcase    <name> <category>
@@ -90,8 +90,8 @@ Public Module ModelFile
                     e = symbol
                     f.RemoveAt(0)
                 Case "beam", "column", "footing"
-                    Dim curve As Curve = Curves(f.Skip(2), False)(0)
-                    e = New FamilyInstance With {.Symbol = symbols(f(0) & "/" & f(1)), .Location = curve.StartPoint,
+                    Dim curve As Curve = Curves(f.Skip(2), False).FirstOrDefault()
+                    e = New FamilyInstance With {.Symbol = symbols(f(0) & "/" & f(1)), .Location = If(curve Is Nothing, Nothing, curve.StartPoint),
                         .StructuralType = [Enum].Parse(GetType(Enums.Type), tokens(0), True),
                         .AnalyticalModel = New AnalyticalModelFrame With {.Curve = curve}}
                     f.RemoveAt(0)

@@ -73,10 +73,10 @@ Module Host
             If TypeOf e Is Elements.FamilyInstance Then
                 Dim fi As Elements.FamilyInstance = e
                 line &= " " & fi.Symbol.Family.Name & "/" & fi.Symbol.Name & " " & fi.StructuralType.ToString()
-                If TypeOf fi.AnalyticalModel Is Structural.AnalyticalModelFrame Then
-                    Dim curve As Geometry.Curve = CType(fi.AnalyticalModel, Structural.AnalyticalModelFrame).Curve
-                    line &= " " & Text(curve.StartPoint) & "-" & Text(curve.EndPoint)
-                Else
+                Dim frame As Structural.AnalyticalModelFrame = TryCast(fi.AnalyticalModel, Structural.AnalyticalModelFrame)
+                If frame IsNot Nothing AndAlso frame.Curve IsNot Nothing Then
+                    line &= " " & Text(frame.Curve.StartPoint) & "-" & Text(frame.Curve.EndPoint)
+                ElseIf fi.Location.xyz IsNot Nothing Then
                     line &= " " & Text(fi.Location)
                 End If
             End If

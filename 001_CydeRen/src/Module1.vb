@@ -2855,9 +2855,9 @@ endf:
     End Function
 
     Private Function MemoryPreserveMaterial(ByVal Increment As Long)
-        If NumberMaterials + Increment > MaxRevitMaterials Then
+        If NumberRevitMaterials + Increment > MaxRevitMaterials Then
             MaxRevitMaterials = MaxRevitMaterials + 100
-            ReDim Preserve RevitMaterials(NumberMaterials + Increment)
+            ReDim Preserve RevitMaterials(MaxRevitMaterials)
         End If
     End Function
 #End Region

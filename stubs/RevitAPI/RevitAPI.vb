@@ -114,8 +114,9 @@ Namespace Autodesk.Revit
         End Function
     End Class
 
-    Public Class ElementSet
-        Private ReadOnly items As New List(Of Element)
+    ''' <summary>Items kept in order, read by a 0-based index.</summary>
+    Public Class ItemArray(Of T)
+        Protected ReadOnly items As New List(Of T)
 
         Public ReadOnly Property Size() As Integer
             Get
@@ -123,8 +124,22 @@ Namespace Autodesk.Revit
             End Get
         End Property
 
-        Public Function Insert(ByVal item As Element) As Boolean
-            items.Add(item)
+        Default Public ReadOnly Property Item(ByVal index As Integer) As T
+            Get
+                Return items(index)
+            End Get
+        End Property
+
+        Public Sub Append(ByVal value As T)
+            items.Add(value)
+        End Sub
+    End Class
+
+    Public Class ElementSet
+        Inherits ItemArray(Of Element)
+
+        Public Function Insert(ByVal element As Element) As Boolean
+            Append(element)
             Return True
         End Function
 
@@ -142,10 +157,10 @@ Namespace Autodesk.Revit
     End Class
 
     Public Class CategorySet
-        Public ReadOnly Items As New List(Of Category)
+        Inherits ItemArray(Of Category)
 
-        Public Function Insert(ByVal item As Category) As Boolean
-            Items.Add(item)
+        Public Function Insert(ByVal category As Category) As Boolean
+            Append(category)
             Return True
         End Function
     End Class
@@ -242,23 +257,7 @@ Namespace Autodesk.Revit.Geometry
     End Class
 
     Public Class CurveArray
-        Private ReadOnly items As New List(Of Curve)
-
-        Public ReadOnly Property Size() As Integer
-            Get
-                Return items.Count
-            End Get
-        End Property
-
-        Public ReadOnly Property Item(ByVal index As Integer) As Curve
-            Get
-                Return items(index)
-            End Get
-        End Property
-
-        Public Sub Append(ByVal curve As Curve)
-            items.Add(curve)
-        End Sub
+        Inherits ItemArray(Of Curve)
     End Class
 
     Public Class Reference
@@ -299,23 +298,7 @@ Namespace Autodesk.Revit.Structural
     End Class
 
     Public Class CompoundStructureLayerArray
-        Private ReadOnly items As New List(Of CompoundStructureLayer)
-
-        Public ReadOnly Property Size() As Integer
-            Get
-                Return items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As CompoundStructureLayer
-            Get
-                Return items(index)
-            End Get
-        End Property
-
-        Public Sub Append(ByVal layer As CompoundStructureLayer)
-            items.Add(layer)
-        End Sub
+        Inherits ItemArray(Of CompoundStructureLayer)
     End Class
 
     Public Class CompoundStructureLayer

@@ -311,9 +311,7 @@ End Namespace
 Namespace Autodesk.Revit.Structural.Enums
 
     Public Enum [Type]
-        NonStructural
         Beam
-        Brace
         Column
         Footing
     End Enum
@@ -466,8 +464,6 @@ Namespace Autodesk.Revit.Parameters
 
     Public Enum [Type]
         [String]
-        [Integer]
-        [Double]
     End Enum
 
     Public Class DefinitionFile

@@ -108,7 +108,7 @@ Public Module ModelFile
                     For Each layer As String() In layers
                         Dim material As MaterialElement = Nothing
                         materials.TryGetValue(layer(1), material)
-                        floor.FloorType.CompoundStructure.Layers().Append(New CompoundStructureLayer With {.Thickness = Num(layer(0)), .Material = material})
+                        floor.FloorType.CompoundStructure.Layers().Insert(New CompoundStructureLayer With {.Thickness = Num(layer(0)), .Material = material})
                     Next
                     Dim model As New AnalyticalModelFloor
                     AppendLoops(model.Curves, loops)
@@ -170,7 +170,7 @@ Public Module ModelFile
     Private Sub AppendLoops(ByVal target As CurveArray, ByVal loops As IEnumerable(Of List(Of String)))
         For Each curveLoop As List(Of String) In loops
             For Each c As Curve In Curves(curveLoop, True)
-                target.Append(c)
+                target.Insert(c)
             Next
         Next
     End Sub

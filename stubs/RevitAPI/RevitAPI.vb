@@ -7,8 +7,6 @@ Namespace Autodesk.Revit
     Public Interface IExternalCommand
         Enum Result
             Succeeded
-            Failed
-            Cancelled
         End Enum
         Function Execute(ByVal application As Application, ByRef message As String, ByVal elements As ElementSet) As Result
     End Interface
@@ -130,18 +128,14 @@ Namespace Autodesk.Revit
             End Get
         End Property
 
-        Public Sub Append(ByVal value As T)
+        Public Function Insert(ByVal value As T) As Boolean
             items.Add(value)
-        End Sub
+            Return True
+        End Function
     End Class
 
     Public Class ElementSet
         Inherits ItemArray(Of Element)
-
-        Public Function Insert(ByVal element As Element) As Boolean
-            Append(element)
-            Return True
-        End Function
 
         Public Function ForwardIterator() As IEnumerator
             Return items.GetEnumerator()
@@ -158,11 +152,6 @@ Namespace Autodesk.Revit
 
     Public Class CategorySet
         Inherits ItemArray(Of Category)
-
-        Public Function Insert(ByVal category As Category) As Boolean
-            Append(category)
-            Return True
-        End Function
     End Class
 
     Public Class BindingMap

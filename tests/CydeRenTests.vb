@@ -177,7 +177,8 @@ Public Class CydeRenTests
         lines(3).StartX = 120
         lines(3).EndX = 120
         lines(3).EndZ = 144
-        Module1.AutoDeskModel.RevitLines = lines
+        ' The exchanged list is left empty: new lines come from the lines handed over.
+        Module1.IntializeAutoDeskModel()
         Module1.SetRevitLines(3, lines)
 
         Module1.UpDateDataToRevitApplication()

@@ -72,7 +72,7 @@ Public Class ExportEtabsCommand
         ' opened.
         If ETABSExportFileName = "" Then
             'dialog box was cancelled, simply exit this subroutine
-            Exit Function
+            Return IExternalCommand.Result.Cancelled
         End If
 
         ' Set file name, objects, and variables
@@ -92,9 +92,12 @@ Public Class ExportEtabsCommand
         ' Open the file to export to
         FileOpen(FileNum, ExportFileName, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockWrite)
         ' OpenAutoDeskModel reads through FileNum, so it must run while the file is open. The file
-        ' is locked against other writers until it is closed right after.
-        OpenAutoDeskModel(FileNum)
-        FileClose(FileNum)
+        ' is locked against other writers until it is closed right after, even when reading fails.
+        Try
+            OpenAutoDeskModel(FileNum)
+        Finally
+            FileClose(FileNum)
+        End Try
         ' These counts come from AutoDeskModel and are only read after OpenAutoDeskModel has run.
         NumberOfLevels = AutoDeskModel.NumberRevitLevels
         NumberOfLines = AutoDeskModel.NumberRevitLines
@@ -236,7 +239,7 @@ Public Class ExportEtabsCommand
         If FormCancelled = True Then
             ' Cancelling here leaves the model already read and converted, but none of the Set*
             ' calls are made.
-            Exit Function
+            Return IExternalCommand.Result.Cancelled
         End If
 
         ' Set number of objects in each group of objects to import

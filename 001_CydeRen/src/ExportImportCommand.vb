@@ -108,7 +108,7 @@ Public Class ExportImportCommand
         sForm.ShowDialog()
         sForm.Dispose()
 
-        If FormCancelled = True Then Exit Function
+        If FormCancelled = True Then Return Autodesk.Revit.IExternalCommand.Result.Cancelled
 
         ' Passed ByRef, so the routine may change it. It is reset before the second call.
         Dim KipsPerKippies As Boolean
@@ -154,7 +154,7 @@ Public Class ExportImportCommand
         End Try
 
         oForm.Dispose()
-        If FormCancelled = True Then Exit Function
+        If FormCancelled = True Then Return Autodesk.Revit.IExternalCommand.Result.Cancelled
 
         TotalNumberLevels = kTotalNumberLevels
 
@@ -227,6 +227,8 @@ Public Class ExportImportCommand
                 EtabsImportFileName = VB6.GetPath & "\CydeRen.EXR"
             End If
         End If
+        ' No name: the exchange-file dialog was cancelled.
+        If EtabsImportFileName = "" Then Return Autodesk.Revit.IExternalCommand.Result.Cancelled
 
         ' Mode 1 only writes the file; launching the program and reading results back happen only
         ' in mode 0.
@@ -400,8 +402,11 @@ Public Class ExportImportCommand
 
             F = FreeFile()
             FileOpen(F, EtabsImportFileName, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockWrite)
-            OpenAutoDeskModel(F)
-            FileClose(F)
+            Try
+                OpenAutoDeskModel(F)
+            Finally
+                FileClose(F)
+            End Try
 
             ' From here the counts come from the file the analysis program wrote back and can
             ' differ from what was sent. The local arrays are reallocated to those counts,
@@ -563,7 +568,7 @@ Public Class ExportImportCommand
             oForm = New frmOptions
             oForm.ShowDialog()
             oForm.Dispose()
-            If FormCancelled = True Then Exit Function
+            If FormCancelled = True Then Return Autodesk.Revit.IExternalCommand.Result.Cancelled
 
             TotalNumberLevels = kTotalNumberLevels
 

@@ -1948,7 +1948,7 @@ BadDialog:
         Dim thisElement As Revit.Element
         Dim rvtFIx As Revit.Elements.FamilyInstance
         Dim CountLevel, CountGrid, NewFI, NewWall, CountFloor, CountFooting As Integer
-        Dim NewPL, newLL, newAL, NewLC As Integer
+        Dim NewPL, newLL, newAL, NewLC, CountLoadCase As Integer
 
         sForm.lstActivity.Items.Add(pApplication.ActiveDocument.Elements.ToString)
 
@@ -1958,7 +1958,7 @@ BadDialog:
         sForm.lstActivity.Items.Add("  Total Walls Updated...(" + Trim(Str(NewWall)) + "/" + Trim(Str(NumberRevitWalls)) + ")")
         sForm.lstActivity.Items.Add("  Total Floors Updated...(" + Trim(Str(CountFloor)) + "/" + Trim(Str(NumberRevitFloors)) + ")")
         sForm.lstActivity.Items.Add("  Total Footings Updated...(" + Trim(Str(CountFooting)) + "/" + Trim(Str(NumberRevitFootings)) + ")")
-        sForm.lstActivity.Items.Add("  Total Load Cases Updated...(" + Trim(Str(CountFloor)) + "/" + Trim(Str(NumberRevitFloors)) + ")")
+        sForm.lstActivity.Items.Add("  Total Load Cases Updated...(" + Trim(Str(CountLoadCase)) + "/" + Trim(Str(NumberRevitLoadCases)) + ")")
         sForm.lstActivity.Items.Add("  Total Point Loads Updated...(" + Trim(Str(NewPL)) + "/" + Trim(Str(NumberRevitPointLoads)) + ")")
         sForm.lstActivity.Items.Add("  Total Line Loads Updated...(" + Trim(Str(newLL)) + "/" + Trim(Str(NumberRevitLineLoads)) + ")")
         sForm.lstActivity.Items.Add("  Total Area Loads Updated...(" + Trim(Str(newAL)) + "/" + Trim(Str(NumberRevitAreaLoads)) + ")")
@@ -2028,13 +2028,13 @@ ProceedToNextElement:
         Dim l As Double, mm As Double, n As Double
         For i = 1 To NumberRevitLines
             ' ID -1 marks a line that has no Revit element yet; one is created here.
-            If AutoDeskModel.RevitLines(i).ID = -1 Then
+            If RevitLines(i).ID = -1 Then
 
                 ReDim loc.xyz(2)
                 ' Line coordinates are held in inches and divided by 12 for Revit's feet.
-                loc.xyz(0) = AutoDeskModel.RevitLines(i).StartX / 12
-                loc.xyz(1) = AutoDeskModel.RevitLines(i).StartY / 12
-                loc.xyz(2) = AutoDeskModel.RevitLines(i).StartZ / 12
+                loc.xyz(0) = RevitLines(i).StartX / 12
+                loc.xyz(1) = RevitLines(i).StartY / 12
+                loc.xyz(2) = RevitLines(i).StartZ / 12
                 If DirectionCosines(RevitLines(i).StartX / 12, RevitLines(i).StartY / 12, RevitLines(i).StartZ / 12, RevitLines(i).EndX / 12, RevitLines(i).EndY / 12, RevitLines(i).EndZ / 12, _
                                 l, mm, n) Then
                     ' n is the Z direction cosine compared exactly: 0 is a horizontal member and
@@ -2087,17 +2087,17 @@ ProceedToNextElement:
     End Function
 
     ''' <summary>
-    ''' Example: 5.4 ft gives 5 feet and 0.4 ft = 4.8 in, so "5' - 4.8"". Values that round to 0
-    ''' feet give only the inch part, and exactly zero gives "0" with no inch mark. CLng rounds
-    ''' halves to even, so 2.5 ft becomes 2 feet plus 6 inches.
+    ''' Example: 5.4 ft gives 5 feet and 0.4 ft = 4.8 in, so "5' - 4.8"". Values under 1
+    ''' foot give only the inch part, and exactly zero gives "0" with no inch mark. 5.6 ft gives
+    ''' "5' - 7.2"": the feet are the whole part, never rounded up.
     ''' </summary>
     Private Function ConvertToArchitectUnits(ByVal InValueInFt As Double) As String
         Dim InFeet As String
         Dim TotalFraction, InInches As Double
         Dim IValue As Long
 
-        ' round to the nearest foot and give the remainder in inches to a tenth of an inch
-        IValue = CLng(InValueInFt)
+        ' whole feet, and the remainder in inches to a tenth of an inch
+        IValue = Int(InValueInFt)
         TotalFraction = InValueInFt - IValue
 
         InInches = TotalFraction * 12
@@ -2985,6 +2985,7 @@ endf:
             myPathMap = pApplication.Options.LibraryPaths
         Catch exc As Exception
             MsgBox(exc.Message)
+            Exit Function
         End Try
 
         myString = myPathMap.ForwardIterator()

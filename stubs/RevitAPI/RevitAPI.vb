@@ -7,6 +7,7 @@ Namespace Autodesk.Revit
     Public Interface IExternalCommand
         Enum Result
             Succeeded
+            Cancelled
         End Enum
         Function Execute(ByVal application As Application, ByRef message As String, ByVal elements As ElementSet) As Result
     End Interface

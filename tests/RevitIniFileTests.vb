@@ -37,6 +37,16 @@ Public Class RevitIniFileTests
     End Sub
 
     <Fact>
+    Public Sub SectionHeaderOnTheLastLineGetsBothCommandsAndABackup()
+        WriteIni("[Language]", "[ExternalCommands]")
+        Assert.True(modRevitIniFile.ModifyRevitIniFile(Dll, Ini))
+        Assert.Equal({"[Language]", "[ExternalCommands]"}, ReadIni("Revitold.ini"))
+        Dim text = ReadIni()
+        Assert.Equal({"[Language]", "[ExternalCommands]", "ECCount=2", "ECClassName1=CydeRen.ExportImportCommand"}, text.Take(4).ToArray())
+        Assert.Equal(11, text.Length)
+    End Sub
+
+    <Fact>
     Public Sub ExistingSectionKeepsOtherCommandsAndIsNotAddedTwice()
         Dim original() As String = {"[Language]", "Select=ENU", "[ExternalCommands]", "ECCount=1", "ECClassName1=Other.Command",
                                     "ECName1=Other", "ECAssembly1=C:\Other.dll", "[Later]", "Key=1"}

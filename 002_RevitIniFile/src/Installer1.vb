@@ -43,6 +43,7 @@ Public Class Installer1
     ''' it is set before ShowDialog. The modal dialog holds the install until it is closed.
     ''' </summary>
     Public Overrides Sub Install(ByVal stateSaver As System.Collections.IDictionary)
+        MyBase.Install(stateSaver)
         ETABSPath = Context.Parameters("assemblypath")
         Dim newfrm As frmRevitIni
         newfrm = New frmRevitIni

@@ -242,6 +242,7 @@ BadPath:
         Catch ex As Exception
             ErrInfo = ex.Message
         Finally
+            If Not rkSubKey Is Nothing Then rkSubKey.Close()
             ' Runs after a caught exception as well; an ErrInfo already holding text, from the
             ' exception or the caller, is left unchanged.
             If ErrInfo = "" And Value = "" Then
@@ -308,58 +309,62 @@ BadPath:
         ' Truncates the file at once; the original text survives only in textList until the backup
         ' below is written.
         sw = New StreamWriter(Trim(RevitFilename), False, New System.Text.UnicodeEncoding)
-        ' With no section present, every line is kept and the two commands are appended as a new
-        ' section numbered 1 and 2; this path writes no backup.
-        If startFind = False Then
-            For i = 1 To Tot
+        Try
+            ' With no section present, every line is kept and the two commands are appended as a new
+            ' section numbered 1 and 2; this path writes no backup.
+            If startFind = False Then
+                For i = 1 To Tot
+                    sw.WriteLine(textList(i))
+                Next
+
+                sw.WriteLine("[ExternalCommands]")
+                sw.WriteLine("ECCount=2")
+                sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
+                sw.WriteLine("ECName1=Send Model to ETABS...")
+                sw.WriteLine("ECDescription1=Export to ETABS...")
+                sw.WriteLine("ECAssembly1=" & ETABSDLLName)
+                sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
+                sw.WriteLine("ECName2=Update Model from ETABS...")
+                sw.WriteLine("ECDescription2=Import from ETABS...")
+                sw.WriteLine("ECAssembly2=" & ETABSDLLName)
+                sw.Close()
+                Exit Function
+            End If
+
+            Dim outText() As String
+            Dim totOutText As Long
+
+            ' Lines before the header are copied unchanged; the header itself is written again below.
+            For i = 1 To start - 1
                 sw.WriteLine(textList(i))
             Next
+            If MakeExternalCommandBlock(Tot, textList, start, last, ETABSDLLName, totOutText, outText) = True Then
+                sw.WriteLine("[ExternalCommands]")
+                For i = 1 To totOutText
+                    sw.WriteLine(outText(i))
+                Next
+            Else
+                sw.WriteLine("[ExternalCommands]")
+                sw.WriteLine("ECCount=2")
+                sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
+                sw.WriteLine("ECName1=Send Model to ETABS...")
+                sw.WriteLine("ECDescription1=Export to ETABS...")
+                sw.WriteLine("ECAssembly1=" & ETABSDLLName)
+                sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
+                sw.WriteLine("ECName2=Update Model from ETABS...")
+                sw.WriteLine("ECDescription2=Import from ETABS...")
+                sw.WriteLine("ECAssembly2=" & ETABSDLLName)
+            End If
 
-            sw.WriteLine("[ExternalCommands]")
-            sw.WriteLine("ECCount=2")
-            sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
-            sw.WriteLine("ECName1=Send Model to ETABS...")
-            sw.WriteLine("ECDescription1=Export to ETABS...")
-            sw.WriteLine("ECAssembly1=" & ETABSDLLName)
-            sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
-            sw.WriteLine("ECName2=Update Model from ETABS...")
-            sw.WriteLine("ECDescription2=Import from ETABS...")
-            sw.WriteLine("ECAssembly2=" & ETABSDLLName)
-            sw.Close()
-            Exit Function
-        End If
-
-        Dim outText() As String
-        Dim totOutText As Long
-
-        ' Lines before the header are copied unchanged; the header itself is written again below.
-        For i = 1 To start - 1
-            sw.WriteLine(textList(i))
-        Next
-        If MakeExternalCommandBlock(Tot, textList, start, last, ETABSDLLName, totOutText, outText) = True Then
-            sw.WriteLine("[ExternalCommands]")
-            For i = 1 To totOutText
-                sw.WriteLine(outText(i))
+            ' last is the next section's header or Tot + 1, so everything from it on is copied
+            ' unchanged.
+            For i = last To Tot
+                sw.WriteLine(textList(i))
             Next
-        Else
-            sw.WriteLine("[ExternalCommands]")
-            sw.WriteLine("ECCount=2")
-            sw.WriteLine("ECClassName1=CydeRen.ExportImportCommand")
-            sw.WriteLine("ECName1=Send Model to ETABS...")
-            sw.WriteLine("ECDescription1=Export to ETABS...")
-            sw.WriteLine("ECAssembly1=" & ETABSDLLName)
-            sw.WriteLine("ECClassName2=CydeRen.ExportEtabsCommand")
-            sw.WriteLine("ECName2=Update Model from ETABS...")
-            sw.WriteLine("ECDescription2=Import from ETABS...")
-            sw.WriteLine("ECAssembly2=" & ETABSDLLName)
-        End If
-
-        ' last is the next section's header or Tot + 1, so everything from it on is copied
-        ' unchanged.
-        For i = last To Tot
-            sw.WriteLine(textList(i))
-        Next
-        sw.Close()
+        Finally
+            ' Closed on an error too, so the file is not left open.
+            sw.Close()
+        End Try
 
         Dim line As StreamWriter
 
@@ -407,9 +412,10 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
         Dim ECDiscriptionStr As String
         Dim ECAssemblyStr As String
 
-        ' ECCount is read only from the line right after the header; if it is elsewhere or not
-        ' numeric, NumECs is 0, no existing command is kept, and both commands become 1 and 2.
-        NumECs = Val(GetStringValue(textlist(start + 1), "ECCount"))
+        ' ECCount is read only from the line right after the header; if it is elsewhere, not
+        ' numeric or the header is the file's last line, NumECs is 0, no existing command is kept,
+        ' and both commands become 1 and 2.
+        If start < tot Then NumECs = Val(GetStringValue(textlist(start + 1), "ECCount"))
         totOutText = 0
         ReDim outText(totOutText)
         If NumECs > 0 Then ReDim rtvECInfo(NumECs)

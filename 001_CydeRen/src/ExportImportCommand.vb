@@ -232,7 +232,7 @@ Public Class ExportImportCommand
 
         ' Mode 1 only writes the file; launching the program and reading results back happen only
         ' in mode 0.
-        If (ETABSImportMode = 1 Or ETABSImportMode = 0) And Not (EtabsImportFileName = "") Then
+        If ETABSImportMode = 1 Or ETABSImportMode = 0 Then
             ' These version values are fixed and written with every file, whatever the model
             ' holds.
             AutoDeskModel.VersionNo = 1

@@ -111,9 +111,9 @@ Public Class ExportImportCommand
         If FormCancelled = True Then Return Autodesk.Revit.IExternalCommand.Result.Cancelled
 
         ' Passed ByRef, so the routine may change it. It is reset before the second call.
-        Dim KipsPerKippies As Boolean
-        KipsPerKippies = False
-        ConvertForceUnitsToKipAndFt(KipsPerKippies)
+        Dim UseKips As Boolean
+        UseKips = False
+        ConvertForceUnitsToKipAndFt(UseKips)
 
 
         GetRevitLevels(kTotalNumberLevels, Levels)
@@ -545,8 +545,8 @@ Public Class ExportImportCommand
 
             ' The earlier call used False before any data was gathered; this call with True comes
             ' only after the results have been read back.
-            KipsPerKippies = True
-            ConvertForceUnitsToKipAndFt(KipsPerKippies)
+            UseKips = True
+            ConvertForceUnitsToKipAndFt(UseKips)
 
             NumberLevels = kTotalNumberLevels
             NumberGrids = kTotalNumberGrids

@@ -36,8 +36,7 @@ Public Class ExportImportCommand
 
         Dim FileName As String
         Dim F As Integer
-        Dim ExecutablePath As String
-        Dim ClassLib As String
+        Dim CommandLine As String
         Dim I As Integer
 
         'Model data
@@ -383,13 +382,12 @@ Public Class ExportImportCommand
         End If
 
         If ETABSImportMode = 0 Then
-            ExecutablePath = ETABSPath
             ' The file name is appended straight after -R with no space; for a file
             ' C:\Addin\CydeRen.EXR the argument is -RC:\Addin\CydeRen.EXR.
-            ClassLib = ExecutablePath & " -R" & EtabsImportFileName
+            CommandLine = ETABSPath & " -R" & EtabsImportFileName
             ' The exchange file is reopened as soon as this returns, so the analysis program must
             ' have finished writing it by then.
-            ExecuteAndWait(ClassLib)
+            ExecuteAndWait(CommandLine)
             DoingExport = True
             If Len(EtabsImportFileName) > 4 Then
                 ' Drops the last four characters (the extension) and appends the suffix, so

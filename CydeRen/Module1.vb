@@ -2605,45 +2605,29 @@ endf:
         Dim Z2 As Double
         Dim Rad As Double
         Dim AddThisArc As Boolean
-        Dim ptt As Revit.Geometry.XYZ
-        Dim arct As Revit.Geometry.Arc
         Dim normx As Double
         Dim normy As Double
         Dim normz As Double
-        arct = arc
-        ptt = arct.Center
-        X0 = ptt.xyz(0)
-        ptt = arct.Center
-        Y0 = ptt.xyz(1)
-        ptt = arct.Center
-        Z0 = ptt.xyz(2)
-        ptt = arct.StartPoint
-        X1 = ptt.xyz(0)
-        ptt = arct.StartPoint
-        Y1 = ptt.xyz(1)
-        ptt = arct.StartPoint
-        Z1 = ptt.xyz(2)
-        ptt = arct.EndPoint
-        X2 = ptt.xyz(0)
-        ptt = arct.EndPoint
-        Y2 = ptt.xyz(1)
-        ptt = arct.EndPoint
-        Z2 = ptt.xyz(2)
-        Rad = arct.Radius
+        X0 = arc.Center.xyz(0)
+        Y0 = arc.Center.xyz(1)
+        Z0 = arc.Center.xyz(2)
+        X1 = arc.StartPoint.xyz(0)
+        Y1 = arc.StartPoint.xyz(1)
+        Z1 = arc.StartPoint.xyz(2)
+        X2 = arc.EndPoint.xyz(0)
+        Y2 = arc.EndPoint.xyz(1)
+        Z2 = arc.EndPoint.xyz(2)
+        Rad = arc.Radius
 
-        ptt = arct.Normal
-        normx = ptt.xyz(0)
-        ptt = arct.Normal
-        normy = ptt.xyz(1)
-        ptt = arct.Normal
-        normz = ptt.xyz(2)
+        normx = arc.Normal.xyz(0)
+        normy = arc.Normal.xyz(1)
+        normz = arc.Normal.xyz(2)
 
         '*****************************************************
         ' move to next point and check if the specified arc is
         ' already stored
         '*****************************************************
 
-        arct = Nothing
         AddThisArc = False
         For i = 1 To NumberRevitArcs
             radiusAdded = False

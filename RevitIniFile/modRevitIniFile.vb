@@ -19,7 +19,7 @@ Module modRevitIniFile
         Dim ECDiscription As String
         Dim ECAssembly As String
     End Structure
-    Private Structure CdislInfoType
+    Private Structure CsidlInfoType
         Dim Value As Long
         Dim Name As String
         Dim Description As String
@@ -88,8 +88,8 @@ Module modRevitIniFile
     Private Const CSIDL_TEMPLATES As Integer = &H15
     Private Const CSIDL_WINDOWS As Integer = &H24
 
-    Private m_CdislInfo() As CdislInfoType
-    Private m_NumCdislInfo As Integer
+    Private m_CsidlInfo() As CsidlInfoType
+    Private m_NumCsidlInfo As Integer
 
     ''' <summary>
     ''' Set by the installer from its "assemblypath" parameter before the form is shown.

@@ -405,7 +405,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
         Dim tmpECName As String
         Dim tmpECDiscription As String
         Dim tmpECAssembly As String
-        Dim rtvECInfo() As rvtINIExternalCommand
+        Dim rvtECInfo() As rvtINIExternalCommand
 
         Dim ECClassNameStr As String
         Dim ECNameStr As String
@@ -418,7 +418,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
         If start < tot Then NumECs = Val(GetStringValue(textlist(start + 1), "ECCount"))
         totOutText = 0
         ReDim outText(totOutText)
-        If NumECs > 0 Then ReDim rtvECInfo(NumECs)
+        If NumECs > 0 Then ReDim rvtECInfo(NumECs)
 
 
         ' For each field, the first line in the section containing the key wins; a field that is
@@ -429,7 +429,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
 
                 tmpECClassName = GetStringValue(textlist(j), ECClassNameStr)
                 If tmpECClassName <> "" Then
-                    rtvECInfo(i).ECClassName = ECClassNameStr & "=" & Trim(tmpECClassName)
+                    rvtECInfo(i).ECClassName = ECClassNameStr & "=" & Trim(tmpECClassName)
                     Exit For
                 End If
             Next j
@@ -438,7 +438,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
 
                 tmpECName = GetStringValue(textlist(j), ECNameStr)
                 If tmpECName <> "" Then
-                    rtvECInfo(i).ECName = ECNameStr & "=" & Trim(tmpECName)
+                    rvtECInfo(i).ECName = ECNameStr & "=" & Trim(tmpECName)
                     Exit For
                 End If
             Next j
@@ -447,7 +447,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
 
                 tmpECDiscription = GetStringValue(textlist(j), ECDiscriptionStr)
                 If tmpECDiscription <> "" Then
-                    rtvECInfo(i).ECDiscription = ECDiscriptionStr & "=" & Trim(tmpECDiscription)
+                    rvtECInfo(i).ECDiscription = ECDiscriptionStr & "=" & Trim(tmpECDiscription)
                     Exit For
                 End If
             Next j
@@ -456,7 +456,7 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
 
                 tmpECAssembly = GetStringValue(textlist(j), ECAssemblyStr)
                 If tmpECAssembly <> "" Then
-                    rtvECInfo(i).ECAssembly = ECAssemblyStr & "=" & Trim(tmpECAssembly)
+                    rvtECInfo(i).ECAssembly = ECAssemblyStr & "=" & Trim(tmpECAssembly)
                     Exit For
                 End If
             Next j
@@ -468,36 +468,36 @@ ByVal textlist() As String, ByVal start As Long, ByVal last As Long, _
         For i = 1 To NumECs
             j = i
             ECStr = "ECClassName" & Trim(Str(i))
-            temp = GetStringValue(rtvECInfo(j).ECClassName, ECStr)
+            temp = GetStringValue(rvtECInfo(j).ECClassName, ECStr)
             ' An existing entry for either class keeps its number, name and description; only its
             ' assembly line is set to the new DLL path, and it is added if it was missing.
             If Trim(temp) = "CydeRen.ExportImportCommand" Then
                 chk1 = True
-                rtvECInfo(j).ECAssembly = "ECAssembly" & Trim(Str(i)) & "=" & ETABSDLLname
+                rvtECInfo(j).ECAssembly = "ECAssembly" & Trim(Str(i)) & "=" & ETABSDLLname
             End If
             If Trim(temp) = "CydeRen.ExportEtabsCommand" Then
                 chk2 = True
-                rtvECInfo(j).ECAssembly = "ECAssembly" & Trim(Str(i)) & "=" & ETABSDLLname
+                rvtECInfo(j).ECAssembly = "ECAssembly" & Trim(Str(i)) & "=" & ETABSDLLname
             End If
-            If rtvECInfo(j).ECClassName <> "" Then
+            If rvtECInfo(j).ECClassName <> "" Then
                 totOutText = totOutText + 1
                 ReDim Preserve outText(totOutText)
-                outText(totOutText) = rtvECInfo(j).ECClassName
+                outText(totOutText) = rvtECInfo(j).ECClassName
             End If
-            If rtvECInfo(j).ECName <> "" Then
+            If rvtECInfo(j).ECName <> "" Then
                 totOutText = totOutText + 1
                 ReDim Preserve outText(totOutText)
-                outText(totOutText) = rtvECInfo(j).ECName
+                outText(totOutText) = rvtECInfo(j).ECName
             End If
-            If rtvECInfo(j).ECDiscription <> "" Then
+            If rvtECInfo(j).ECDiscription <> "" Then
                 totOutText = totOutText + 1
                 ReDim Preserve outText(totOutText)
-                outText(totOutText) = rtvECInfo(j).ECDiscription
+                outText(totOutText) = rvtECInfo(j).ECDiscription
             End If
-            If rtvECInfo(j).ECAssembly <> "" Then
+            If rvtECInfo(j).ECAssembly <> "" Then
                 totOutText = totOutText + 1
                 ReDim Preserve outText(totOutText)
-                outText(totOutText) = rtvECInfo(j).ECAssembly
+                outText(totOutText) = rvtECInfo(j).ECAssembly
             End If
 
 

@@ -2963,7 +2963,6 @@ endf:
         Dim libraries() As String
         Dim currentPath As String
         Dim aIterator As System.Collections.IEnumerator
-        Dim myString As Revit.Collections.StringStringMapIterator
         Dim myPathMap As Revit.Collections.StringStringMap
         Try
             myPathMap = pApplication.Options.LibraryPaths
@@ -2972,8 +2971,7 @@ endf:
             Exit Function
         End Try
 
-        myString = myPathMap.ForwardIterator()
-        aIterator = myString
+        aIterator = myPathMap.ForwardIterator()
         Dim CurrentPathCaption As String
         Dim i As Long
         While aIterator.MoveNext()

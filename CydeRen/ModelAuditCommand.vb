@@ -23,14 +23,14 @@ Public Class ModelAuditCommand
         Dim NumWalls As Long
         Dim NumFrames As Long
         '***How many walls and frames are there?
-        Dim Temp As System.Collections.IEnumerator = application.ActiveDocument.Elements
-        While Temp.MoveNext
+        Dim Iter As System.Collections.IEnumerator = application.ActiveDocument.Elements
+        While Iter.MoveNext
 
-            e = Temp.Current
+            e = Iter.Current
 
-            If TypeOf Temp.Current Is Autodesk.Revit.Elements.Wall Then
+            If TypeOf Iter.Current Is Autodesk.Revit.Elements.Wall Then
 
-                w = Temp.Current
+                w = Iter.Current
                 ' DoEvents keeps the window responsive while the loop runs.
                 System.Windows.Forms.Application.DoEvents()
                 ' Walls without an analytical model are not counted. The jump lands on the
@@ -41,7 +41,7 @@ Public Class ModelAuditCommand
             End If
 NEXTSTEP:
             If TypeOf e Is Autodesk.Revit.Elements.FamilyInstance Then
-                FamInst = Temp.Current
+                FamInst = Iter.Current
 
                 If Not FamInst.AnalyticalModel Is Nothing Then
                     Z = FamInst.AnalyticalModel
@@ -57,13 +57,13 @@ NEXTSTEP:
 
         End While
         ' Reset rewinds the enumerator so the second pass starts again from the first element.
-        Temp.Reset()
+        Iter.Reset()
         '***Go through each Wall or Frame
-        While Temp.MoveNext
-            e = Temp.Current
-            If TypeOf Temp.Current Is Autodesk.Revit.Elements.Wall Then
+        While Iter.MoveNext
+            e = Iter.Current
+            If TypeOf Iter.Current Is Autodesk.Revit.Elements.Wall Then
 
-                w = Temp.Current
+                w = Iter.Current
                 System.Windows.Forms.Application.DoEvents()
                 If w.AnalyticalModel Is Nothing Then GoTo NEXTSTEP2
                 wm = w.AnalyticalModel
@@ -79,7 +79,7 @@ NEXTSTEP:
             End If
 NEXTSTEP2:
             If TypeOf e Is Autodesk.Revit.Elements.FamilyInstance Then
-                FamInst = Temp.Current
+                FamInst = Iter.Current
                 If Not FamInst.AnalyticalModel Is Nothing Then
                     Z = FamInst.AnalyticalModel
 

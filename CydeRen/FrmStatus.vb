@@ -36,11 +36,11 @@ Friend Class FrmStatus
         ' Start is disabled first so the transfer can only run once per showing; OK stays disabled
         ' until the transfer call returns.
         cmdStart.Enabled = False
-        ' Only Unchecked (0) and Checked (1) are mapped; an Indeterminate box leaves
+        ' Only Unchecked and Checked are mapped; an Indeterminate box leaves
         ' DoRevitSelectedItemsOnly at its previous value.
-        If chkSelection.CheckState = 0 Then
+        If chkSelection.CheckState = CheckState.Unchecked Then
             DoRevitSelectedItemsOnly = False
-        ElseIf chkSelection.CheckState = 1 Then
+        ElseIf chkSelection.CheckState = CheckState.Checked Then
             DoRevitSelectedItemsOnly = True
         End If
 
@@ -56,9 +56,9 @@ Friend Class FrmStatus
         FormCancelled = False
         ' The checkbox is read again here, so the flag matches the box as it stands when the form
         ' closes.
-        If chkSelection.CheckState = 0 Then
+        If chkSelection.CheckState = CheckState.Unchecked Then
             DoRevitSelectedItemsOnly = False
-        ElseIf chkSelection.CheckState = 1 Then
+        ElseIf chkSelection.CheckState = CheckState.Checked Then
             DoRevitSelectedItemsOnly = True
         End If
 

@@ -93,7 +93,7 @@ Public Class frmRevitIni
         ' A missing library is not reported as an error and does not stop the update.
         If ETABSPath <> "" Then
             If System.IO.File.Exists(ETABSPath) Then
-                s1 &= "CydeRen.dll Exists ... OK. " & Chr(10) & Chr(13)
+                s1 &= "CydeRen.dll Exists ... OK. " & vbLf & vbCr
             End If
         End If
         If RevitPath = "" Then
@@ -101,7 +101,7 @@ Public Class frmRevitIni
             Exit Sub
         Else
             If System.IO.File.Exists(RevitPath) Then
-                s1 &= "Revit.exe Exists ... OK.  " & Chr(10) & Chr(13)
+                s1 &= "Revit.exe Exists ... OK.  " & vbLf & vbCr
                 If Len(RevitPath) > 3 Then
                     ' Recomputed here so the settings path always matches the executable just
                     ' checked.

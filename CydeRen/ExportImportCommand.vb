@@ -235,7 +235,7 @@ Public Class ExportImportCommand
             ' These version values are fixed and written with every file, whatever the model
             ' holds.
             AutoDeskModel.VersionNo = 1
-            AutoDeskModel.Version = "ETABS 9.0.1"
+            AutoDeskModel.Version = ProgramVersion
             AutoDeskModel.IsRevitModelAvailable = True
             AutoDeskModel.ModelAvailable = True
             AutoDeskModel.NumberRevitLevels = TotalNumberLevels

@@ -969,7 +969,6 @@ Partial Module Module1
     ''' </summary>
     Private Function ImportOneLineLoad(ByRef Elem As Revit.Element, ByRef loadbase As Revit.Elements.LoadBase)
 
-        Dim ThisIsL As Boolean = False
         Dim LineLoadx As Revit.Elements.LineLoad
         LineLoadx = loadbase
         System.Windows.Forms.Application.DoEvents()
